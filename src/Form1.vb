@@ -761,7 +761,7 @@ Public Class Form1
         GS1_Databar_7(31) = &H32
         GS1_Databar_7(32) = &H33
         GS1_Databar_7(33) = &H33
-        GS1_Databar_7(34) = &H30
+        GS1_Databar_7(34) = &H0
         ControlCommand(GS1_Databar_7, 35)
         ControlCommand(RESETCOMMAND, 1)
 
@@ -816,7 +816,7 @@ Public Class Form1
         GS1_Databar_8(41) = &H32
         GS1_Databar_8(42) = &H33
         GS1_Databar_8(43) = &H31
-        GS1_Databar_8(44) = &H30
+        GS1_Databar_8(44) = &H0
         ControlCommand(GS1_Databar_8, 45)
         ControlCommand(RESETCOMMAND, 1)
 

@@ -1,0 +1,183 @@
+/* Stand-in for the printer maker's native library WoosimPrinter.dll, for Mono on Linux.
+ * It keeps one connection to the printer, a serial port or a TCP socket, and one spool of
+ * printer commands and text that PrintSpool writes to that connection. The printer behind it is
+ * whatever is at the other end: a socat pseudo-terminal or a TCP listener on this machine.
+ * Windows' port names map onto the working folder: "COM3:" opens ./COM3. */
+#include <errno.h>
+#include <fcntl.h>
+#include <netdb.h>
+#include <poll.h>
+#include <stdio.h>
+#include <string.h>
+#include <sys/socket.h>
+#include <termios.h>
+#include <unistd.h>
+
+#define SUCCESS 1
+#define SOCKET_ERROR -1
+#define CONNECT_FAIL -2
+#define ALREADY_CONNECTED -3
+#define NOT_OPEN_THE_PORT -11
+#define BUFFER_OVERFLOW -12
+#define OPERATOR_ERROR -13
+/* InitPrinter's codes, as OPEN_Click shows them */
+#define ALREADY_OPENED -1
+#define CANNOT_OPEN -2
+#define CANNOT_CONFIGURE -3
+
+#define SPOOL_SIZE 65536
+
+static int conn = -1;
+static unsigned char spool[SPOOL_SIZE];
+static int spooled;
+
+static int append(const void *bytes, int n)
+{
+    if (conn < 0)
+        return NOT_OPEN_THE_PORT;
+    if (n < 0 || (n > 0 && !bytes))
+        return OPERATOR_ERROR;
+    if (n > SPOOL_SIZE - spooled)
+        return BUFFER_OVERFLOW;
+    memcpy(spool + spooled, bytes, n);
+    spooled += n;
+    return n;
+}
+
+static int write_all(const unsigned char *bytes, int n)
+{
+    int done = 0;
+    while (done < n) {
+        ssize_t w = write(conn, bytes + done, n - done);
+        if (w < 0 && errno == EINTR)
+            continue;
+        if (w <= 0)
+            return SOCKET_ERROR;
+        done += w;
+    }
+    return done;
+}
+
+static speed_t speed_of(int baud)
+{
+    switch (baud) {
+    case 9600: return B9600;
+    case 19200: return B19200;
+    case 38400: return B38400;
+    case 57600: return B57600;
+    case 115200: return B115200;
+    }
+    return 0;
+}
+
+int InitPrinter(const char *port, int baud, int protocol)
+{
+    char path[256];
+    struct termios tio;
+    speed_t speed = speed_of(baud);
+    if (conn >= 0)
+        return ALREADY_OPENED;
+    if (!port || !*port || strlen(port) >= sizeof path - 2)
+        return CANNOT_OPEN;
+    snprintf(path, sizeof path, "./%s", port);
+    if (path[strlen(path) - 1] == ':')
+        path[strlen(path) - 1] = 0;
+    int fd = open(path, O_RDWR | O_NOCTTY);
+    if (fd < 0)
+        return CANNOT_OPEN;
+    if (!speed || tcgetattr(fd, &tio) != 0) {
+        close(fd);
+        return CANNOT_CONFIGURE;
+    }
+    cfmakeraw(&tio);
+    cfsetspeed(&tio, speed);
+    tio.c_cflag |= CLOCAL | CREAD;
+    if (protocol)
+        tio.c_cflag |= CRTSCTS;
+    else
+        tio.c_cflag &= ~CRTSCTS;
+    if (tcsetattr(fd, TCSANOW, &tio) != 0) {
+        close(fd);
+        return CANNOT_CONFIGURE;
+    }
+    conn = fd;
+    spooled = 0;
+    return SUCCESS;
+}
+
+int InitWlanPrinter(const char *address, int port, int timeout, int protocol)
+{
+    char service[16];
+    struct addrinfo hints = {0}, *found;
+    int fd = -1;
+    (void)protocol;
+    if (conn >= 0)
+        return ALREADY_CONNECTED;
+    hints.ai_socktype = SOCK_STREAM;
+    snprintf(service, sizeof service, "%d", port);
+    if (!address || !*address || getaddrinfo(address, service, &hints, &found) != 0)
+        return CONNECT_FAIL;
+    fd = socket(found->ai_family, SOCK_STREAM, 0);
+    if (fd < 0) {
+        freeaddrinfo(found);
+        return SOCKET_ERROR;
+    }
+    /* connect without blocking, and wait for it at most timeout ms */
+    fcntl(fd, F_SETFL, O_NONBLOCK);
+    int rc = connect(fd, found->ai_addr, found->ai_addrlen);
+    freeaddrinfo(found);
+    if (rc != 0 && errno == EINPROGRESS) {
+        struct pollfd p = {fd, POLLOUT, 0};
+        int error = 0;
+        socklen_t len = sizeof error;
+        rc = poll(&p, 1, timeout) == 1 && getsockopt(fd, SOL_SOCKET, SO_ERROR, &error, &len) == 0 && error == 0 ? 0 : -1;
+    }
+    if (rc != 0) {
+        close(fd);
+        return CONNECT_FAIL;
+    }
+    fcntl(fd, F_SETFL, 0);
+    conn = fd;
+    spooled = 0;
+    return SUCCESS;
+}
+
+int ControlCommand(const unsigned char *cmd, int length)
+{
+    return append(cmd, length);
+}
+
+/* Font value &H1 is double height and &H2 double width (both may be set); they go to the printer
+ * with emphasis as its print-mode command, ESC ! n, before the text. */
+int SaveSpool(const char *text, int font, int emphasis)
+{
+    unsigned char mode[3] = {0x1B, 0x21, (font & 1 ? 0x10 : 0) | (font & 2 ? 0x20 : 0) | (emphasis ? 0x08 : 0)};
+    int n = text ? strlen(text) : 0;
+    if (conn < 0)
+        return NOT_OPEN_THE_PORT;
+    if (3 + n > SPOOL_SIZE - spooled)
+        return BUFFER_OVERFLOW;
+    append(mode, 3);
+    append(text, n);
+    return 3 + n;
+}
+
+int PrintSpool(int delete_spool)
+{
+    if (conn < 0)
+        return NOT_OPEN_THE_PORT;
+    int written = write_all(spool, spooled);
+    if (delete_spool)
+        spooled = 0;
+    return written;
+}
+
+int ClosePrinter(void)
+{
+    if (conn < 0)
+        return 0;
+    close(conn);
+    conn = -1;
+    spooled = 0;
+    return 1;
+}

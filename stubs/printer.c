@@ -8,6 +8,7 @@
 #include <netdb.h>
 #include <poll.h>
 #include <stdio.h>
+#include <stdlib.h>
 #include <string.h>
 #include <sys/socket.h>
 #include <termios.h>
@@ -160,6 +161,90 @@ int SaveSpool(const char *text, int font, int emphasis)
     append(mode, 3);
     append(text, n);
     return 3 + n;
+}
+
+static int le16(const unsigned char *p) { return p[0] | p[1] << 8; }
+static int le32(const unsigned char *p) { return p[0] | p[1] << 8 | p[2] << 16 | p[3] << 24; }
+
+/* Reads an uncompressed 1-bit BMP and spools it as the raster bit-image command GS v 0, at x, y
+ * (ESC $ and GS $, the page-mode positions). "\woosim.bmp", from the drive root, is taken from
+ * the working folder: ./woosim.bmp. */
+int BmpSaveSpool(const char *path, int x, int y)
+{
+    char name[256];
+    int i, r, result = OPERATOR_ERROR;
+    if (conn < 0)
+        return NOT_OPEN_THE_PORT;
+    if (!path || strlen(path) >= sizeof name - 2)
+        return OPERATOR_ERROR;
+    if (path[0] && path[1] == ':')
+        path += 2;
+    while (*path == '\\' || *path == '/')
+        path++;
+    snprintf(name, sizeof name, "./%s", path);
+    for (i = 0; name[i]; i++)
+        if (name[i] == '\\')
+            name[i] = '/';
+    FILE *f = fopen(name, "rb");
+    if (!f)
+        return OPERATOR_ERROR;
+    fseek(f, 0, SEEK_END);
+    long size = ftell(f);
+    rewind(f);
+    unsigned char *file = size >= 62 ? malloc(size) : NULL, *out = NULL;
+    if (file && fread(file, 1, size, f) == (size_t)size && file[0] == 'B' && file[1] == 'M' && le16(file + 28) == 1 && le32(file + 30) == 0) {
+        long offset = le32(file + 10), palette = 14 + le32(file + 14);
+        int width = le32(file + 18), height = le32(file + 22), rows = abs(height);
+        long stride = (width + 31) / 32 * 4, bytes = (width + 7) / 8;
+        if (width > 0 && width <= 0xFFFF * 8 && rows > 0 && rows <= 0xFFFF && palette + 8 <= size && offset >= 0 &&
+            offset + stride * rows <= size && (out = malloc(16 + bytes * rows))) {
+            /* which of the two palette colours print: the dark one */
+            int dark0 = file[palette] * 114 + file[palette + 1] * 587 + file[palette + 2] * 299 < 128000;
+            int dark1 = file[palette + 4] * 114 + file[palette + 5] * 587 + file[palette + 6] * 299 < 128000;
+            unsigned char *o = out;
+            *o++ = 0x1B, *o++ = 0x24, *o++ = x & 0xFF, *o++ = x >> 8 & 0xFF;
+            *o++ = 0x1D, *o++ = 0x24, *o++ = y & 0xFF, *o++ = y >> 8 & 0xFF;
+            *o++ = 0x1D, *o++ = 0x76, *o++ = 0x30, *o++ = 0;
+            *o++ = bytes & 0xFF, *o++ = bytes >> 8, *o++ = rows & 0xFF, *o++ = rows >> 8;
+            for (r = 0; r < rows; r++) {
+                /* rows are stored bottom-up unless the height is negative */
+                const unsigned char *row = file + offset + stride * (height > 0 ? rows - 1 - r : r);
+                for (i = 0; i < bytes; i++) {
+                    unsigned char mask = i == bytes - 1 && width % 8 ? 0xFF << (8 - width % 8) : 0xFF;
+                    *o++ = ((dark1 ? row[i] : 0) | (dark0 ? ~row[i] : 0)) & mask;
+                }
+            }
+            result = append(out, o - out);
+        }
+    }
+    free(out);
+    free(file);
+    fclose(f);
+    return result;
+}
+
+/* Spools a 1D bar code of the printer's type &H41..&H49 (GS k) with its module width (GS w),
+ * height (GS h) and HRI below it or none (GS H), at xPos in a prtWidth by prtHeight page area. */
+int BarcodeSaveSpool(int type, int barWidth, int barHeight, int hri, const char *data, int prtWidth, int prtHeight, int xPos)
+{
+    unsigned char out[300], *o = out;
+    int n = data ? strlen(data) : 0;
+    if (conn < 0)
+        return NOT_OPEN_THE_PORT;
+    if (type < 0x41 || type > 0x49 || n < 1 || n > 255 || barWidth < 1 || barWidth > 255 || barHeight < 1 || barHeight > 255)
+        return OPERATOR_ERROR;
+    *o++ = 0x1B, *o++ = 0x4C;
+    *o++ = 0x1B, *o++ = 0x57, *o++ = 0, *o++ = 0, *o++ = 0, *o++ = 0;
+    *o++ = prtWidth & 0xFF, *o++ = prtWidth >> 8 & 0xFF, *o++ = prtHeight & 0xFF, *o++ = prtHeight >> 8 & 0xFF;
+    *o++ = 0x1B, *o++ = 0x24, *o++ = xPos & 0xFF, *o++ = xPos >> 8 & 0xFF;
+    *o++ = 0x1D, *o++ = 0x77, *o++ = barWidth;
+    *o++ = 0x1D, *o++ = 0x68, *o++ = barHeight;
+    *o++ = 0x1D, *o++ = 0x48, *o++ = hri ? 2 : 0;
+    *o++ = 0x1D, *o++ = 0x6B, *o++ = type, *o++ = n;
+    memcpy(o, data, n);
+    o += n;
+    *o++ = 0x0C;
+    return append(out, o - out);
 }
 
 int PrintSpool(int delete_spool)

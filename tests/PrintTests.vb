@@ -52,6 +52,29 @@ Public Class PrintTests
     End Sub
 
     <Fact>
+    Public Sub Bitmap_sends_the_page_with_the_raster()
+        ' 10 by 2 dots, palette white then black, rows bottom-up and padded to 4 bytes; the pad
+        ' bits of the top row are set and must not print.
+        IO.File.WriteAllBytes("woosim.bmp", Seq("BM", 70, 0, 0, 0, 0, 0, 0, 0, 62, 0, 0, 0, 40, 0, 0, 0, 10, 0, 0, 0, 2, 0, 0, 0, 1, 0, 1, 0,
+                                               New Byte(23) {}, 255, 255, 255, 0, 0, 0, 0, 0, &HC, 0, 0, 0, &HC0, &HFF, 0, 0))
+        Dim page = Seq(&H1B, 64, &H1B, &H4C, &H1B, &H57, 0, 0, 0, 0, &H80, 1, &HA7, 0, &H18)
+        Assert.Equal(Seq(page, &H1B, &H24, 0, 0, &H1D, &H24, 0, 0, &H1D, &H76, &H30, 0, 2, 0, 2, 0, &HC0, &HC0, &HC, 0, &HC), Printed("BITMAP"))
+        IO.File.Delete("woosim.bmp")
+        Assert.Equal(Seq(page, &HC), Printed("BITMAP"))
+    End Sub
+
+    <Fact>
+    Public Sub Bar_1d_sends_nine_codes()
+        Dim codes = {"12345678901", "0123456789012", "12345678901", "12345678", "123456789", "1234567892", "1234567892", "1234567892", "1234567892"}
+        Dim expected As New List(Of Byte)
+        For i = 0 To 8
+            expected.AddRange(Seq(&H1B, &H4C, &H1B, &H57, 0, 0, 0, 0, &H80, 1, 200, 0, &H1B, &H24, 0, 0,
+                                  &H1D, &H77, 2, &H1D, &H68, 100, &H1D, &H48, 2, &H1D, &H6B, &H41 + i, codes(i).Length, codes(i), &HC))
+        Next
+        Assert.Equal(expected.ToArray(), Printed("Button7"))
+    End Sub
+
+    <Fact>
     Public Sub Track_2_3_sends_its_command()
         Assert.Equal(Seq(&H1B, &H4D, &H45), Printed("Button3"))
     End Sub

@@ -2,14 +2,20 @@
  * It keeps one connection to the printer, a serial port or a TCP socket, and one spool of
  * printer commands and text that PrintSpool writes to that connection. The printer behind it is
  * whatever is at the other end: a socat pseudo-terminal or a TCP listener on this machine.
- * Windows' port names map onto the working folder: "COM3:" opens ./COM3. */
+ * Windows' port names map onto the working folder: "COM3:" opens ./COM3.
+ * From OPEN to CLOSE, what the printer sends back is posted to this process's windows as the
+ * registered message WOOSIM_PRT_OK: a one-byte answer code as WParam, or anything else (card
+ * data) as WParam DATA with LParam pointing at the bytes, followed by zero bytes. */
 #include <errno.h>
 #include <fcntl.h>
+#include <pthread.h>
+#include <stdint.h>
 #include <netdb.h>
 #include <poll.h>
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
+#include <sys/mman.h>
 #include <sys/socket.h>
 #include <termios.h>
 #include <unistd.h>
@@ -26,11 +32,30 @@
 #define CANNOT_OPEN -2
 #define CANNOT_CONFIGURE -3
 
+/* the answers the printer sends, as Form1 names them */
+#define ETX 3
+#define EOT 4
+#define ACK 6
+#define NACK 21
+#define MSR_FAIL 77
+#define DATA 68
+#define CAN 0x18
+
 #define SPOOL_SIZE 65536
+#define SLOTS 16
+#define SLOT_SIZE 4096
+#define HWND_BROADCAST 0xFFFF
+
+uint32_t RegisterWindowMessageA(const char *name);
+int PostMessageA(uintptr_t hwnd, uint32_t msg, uintptr_t wparam, intptr_t lparam);
 
 static int conn = -1;
 static unsigned char spool[SPOOL_SIZE];
 static int spooled;
+static pthread_t listener;
+static volatile int stopping;
+static unsigned char *slots;
+static unsigned int next_slot;
 
 static int append(const void *bytes, int n)
 {
@@ -57,6 +82,54 @@ static int write_all(const unsigned char *bytes, int n)
         done += w;
     }
     return done;
+}
+
+/* Memory for card data below 2^31: a posted LParam reaches Mono's window as 32 bits. The slots are
+ * used in turn, so each stays valid long after the form has read it. */
+static unsigned char *low_memory(void)
+{
+    uintptr_t at;
+    for (at = 0x10000000; at < 0x80000000u; at += 0x1000000) {
+        void *p = mmap((void *)at, SLOTS * SLOT_SIZE, PROT_READ | PROT_WRITE, MAP_PRIVATE | MAP_ANONYMOUS | MAP_FIXED_NOREPLACE, -1, 0);
+        if (p == (void *)at)
+            return p;
+        if (p != MAP_FAILED)
+            munmap(p, SLOTS * SLOT_SIZE);
+    }
+    return NULL;
+}
+
+static void *listen_to_printer(void *connection)
+{
+    int fd = (intptr_t)connection;
+    unsigned char answer[SLOT_SIZE - 4];
+    uint32_t msg = RegisterWindowMessageA("WOOSIM_PRT_OK");
+    while (!stopping) {
+        struct pollfd p = {fd, POLLIN, 0};
+        if (poll(&p, 1, 100) <= 0)
+            continue;
+        ssize_t n = read(fd, answer, sizeof answer);
+        if (n <= 0)
+            break;
+        if (n == 1 && (answer[0] == EOT || answer[0] == ETX || answer[0] == ACK || answer[0] == NACK || answer[0] == MSR_FAIL)) {
+            PostMessageA(HWND_BROADCAST, msg, answer[0], 0);
+        } else if (slots || (slots = low_memory())) {
+            unsigned char *slot = slots + SLOT_SIZE * (next_slot++ % SLOTS);
+            memset(slot, 0, SLOT_SIZE);
+            memcpy(slot, answer, n);
+            PostMessageA(HWND_BROADCAST, msg, DATA, (intptr_t)slot);
+        }
+    }
+    return NULL;
+}
+
+static int connected(int fd)
+{
+    conn = fd;
+    spooled = 0;
+    stopping = 0;
+    pthread_create(&listener, NULL, listen_to_printer, (void *)(intptr_t)fd);
+    return SUCCESS;
 }
 
 static speed_t speed_of(int baud)
@@ -101,9 +174,7 @@ int InitPrinter(const char *port, int baud, int protocol)
         close(fd);
         return CANNOT_CONFIGURE;
     }
-    conn = fd;
-    spooled = 0;
-    return SUCCESS;
+    return connected(fd);
 }
 
 int InitWlanPrinter(const char *address, int port, int timeout, int protocol)
@@ -138,9 +209,7 @@ int InitWlanPrinter(const char *address, int port, int timeout, int protocol)
         return CONNECT_FAIL;
     }
     fcntl(fd, F_SETFL, 0);
-    conn = fd;
-    spooled = 0;
-    return SUCCESS;
+    return connected(fd);
 }
 
 int ControlCommand(const unsigned char *cmd, int length)
@@ -257,10 +326,30 @@ int PrintSpool(int delete_spool)
     return written;
 }
 
+/* Asks the printer to read a card: ESC M with the tracks, 'B' for track 2 and 'C' for track 3
+ * ('E', both, is what 2/3 Track spools). Form1 passes False for track 2 and True for track 3.
+ * The card data comes back through the listener. */
+void CardRead(int track3)
+{
+    unsigned char read_card[3] = {0x1B, 0x4D, track3 ? 'C' : 'B'};
+    if (conn >= 0)
+        write_all(read_card, 3);
+}
+
+/* Ends the printer's wait for a card. */
+void CardCancel(void)
+{
+    unsigned char cancel = CAN;
+    if (conn >= 0)
+        write_all(&cancel, 1);
+}
+
 int ClosePrinter(void)
 {
     if (conn < 0)
         return 0;
+    stopping = 1;
+    pthread_join(listener, NULL);
     close(conn);
     conn = -1;
     spooled = 0;

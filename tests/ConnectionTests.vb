@@ -34,6 +34,11 @@ Public Class ConnectionTests
                 ui.Ctl(Of ComboBox)("m_cboCtrlSetPort").SelectedIndex = 0
                 ui.Click("OPEN")
                 Assert.Equal("Success", ui.Text1)
+                ' USE turns RTS/CTS flow control on; the speed is the chosen one
+                Dim stty = Process.Start(New ProcessStartInfo("stty", "-F COM1 -a") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+                Dim settings = stty.StandardOutput.ReadToEnd()
+                Assert.Contains("speed 9600 baud", settings)
+                Assert.Contains(" crtscts", settings)
             End Using
         Finally
             pty.Kill()

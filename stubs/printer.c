@@ -85,7 +85,8 @@ static int write_all(const unsigned char *bytes, int n)
 }
 
 /* Memory for card data below 2^31: a posted LParam reaches Mono's window as 32 bits. The slots are
- * used in turn, so each stays valid long after the form has read it. */
+ * used in turn, so a slot is written again only after fifteen more messages, by which time the form
+ * has read it. */
 static unsigned char *low_memory(void)
 {
     uintptr_t at;

@@ -133,6 +133,26 @@ static int connected(int fd)
     return SUCCESS;
 }
 
+/* Windows names map onto the working folder: "COM3:" is ./COM3 and "\woosim.bmp" (from the drive
+ * root) is ./woosim.bmp. Gives 0 for an empty or too long name. */
+static int local_path(const char *windows, char *path, size_t size)
+{
+    size_t i;
+    if (!windows || !*windows || strlen(windows) >= size - 2)
+        return 0;
+    if (windows[1] == ':')
+        windows += 2;
+    while (*windows == '\\' || *windows == '/')
+        windows++;
+    snprintf(path, size, "./%s", windows);
+    for (i = 0; path[i]; i++)
+        if (path[i] == '\\')
+            path[i] = '/';
+    if (path[i - 1] == ':')
+        path[i - 1] = 0;
+    return 1;
+}
+
 static speed_t speed_of(int baud)
 {
     switch (baud) {
@@ -152,11 +172,8 @@ int InitPrinter(const char *port, int baud, int protocol)
     speed_t speed = speed_of(baud);
     if (conn >= 0)
         return ALREADY_OPENED;
-    if (!port || !*port || strlen(port) >= sizeof path - 2)
+    if (!local_path(port, path, sizeof path))
         return CANNOT_OPEN;
-    snprintf(path, sizeof path, "./%s", port);
-    if (path[strlen(path) - 1] == ':')
-        path[strlen(path) - 1] = 0;
     int fd = open(path, O_RDWR | O_NOCTTY);
     if (fd < 0)
         return CANNOT_OPEN;
@@ -237,24 +254,15 @@ static int le16(const unsigned char *p) { return p[0] | p[1] << 8; }
 static int le32(const unsigned char *p) { return p[0] | p[1] << 8 | p[2] << 16 | p[3] << 24; }
 
 /* Reads an uncompressed 1-bit BMP and spools it as the raster bit-image command GS v 0, at x, y
- * (ESC $ and GS $, the page-mode positions). "\woosim.bmp", from the drive root, is taken from
- * the working folder: ./woosim.bmp. */
+ * (ESC $ and GS $, the page-mode positions). */
 int BmpSaveSpool(const char *path, int x, int y)
 {
     char name[256];
     int i, r, result = OPERATOR_ERROR;
     if (conn < 0)
         return NOT_OPEN_THE_PORT;
-    if (!path || strlen(path) >= sizeof name - 2)
+    if (!local_path(path, name, sizeof name))
         return OPERATOR_ERROR;
-    if (path[0] && path[1] == ':')
-        path += 2;
-    while (*path == '\\' || *path == '/')
-        path++;
-    snprintf(name, sizeof name, "./%s", path);
-    for (i = 0; name[i]; i++)
-        if (name[i] == '\\')
-            name[i] = '/';
     FILE *f = fopen(name, "rb");
     if (!f)
         return OPERATOR_ERROR;

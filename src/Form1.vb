@@ -126,12 +126,12 @@ Public Class Form1
         ClosePrinter()
         If chkTcpip.Checked = True Then
             Dim sIP_ADDR As String
-            Dim iPotnum As Integer
+            Dim iPortNum As Integer
             sIP_ADDR = textIPaddress.Text
             ' The network path always uses port 1470 and a timeout argument of 3000; only the
             ' address comes from the form.
-            iPotnum = 1470
-            wlanHandle = InitWlanPrinter(sIP_ADDR, iPotnum, 3000, ConState)
+            iPortNum = 1470
+            wlanHandle = InitWlanPrinter(sIP_ADDR, iPortNum, 3000, ConState)
             ' A code outside 1 to -5 leaves Resultstr empty, so TextBox1 is cleared rather than
             ' showing the value.
             Select Case wlanHandle

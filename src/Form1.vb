@@ -340,8 +340,8 @@ Public Class Form1
     Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
         Dim CallCommand() As Byte = New Byte(3) {}
         CallCommand(0) = &H1B
-        CallCommand(1) = MSR_FAIL
-        CallCommand(2) = CODE39
+        CallCommand(1) = &H4D
+        CallCommand(2) = &H45
         ControlCommand(CallCommand, 3)
         PrintSpool(True)
     End Sub
@@ -507,7 +507,7 @@ Public Class Form1
         SETBARCODE1(0) = &H1B
         SETBARCODE1(1) = &H5A
         SETBARCODE1(2) = &H0
-        SETBARCODE1(3) = MSR_FAIL
+        SETBARCODE1(3) = &H4D
         SETBARCODE1(4) = &H3
         SETBARCODE1(5) = &HE
         SETBARCODE1(6) = &H0
@@ -542,7 +542,7 @@ Public Class Form1
         SETBARCODE2(0) = &H1B
         SETBARCODE2(1) = &H5A
         SETBARCODE2(2) = &H4
-        SETBARCODE2(3) = MSR_FAIL
+        SETBARCODE2(3) = &H4D
         SETBARCODE2(4) = &H3
         SETBARCODE2(5) = &HE
         SETBARCODE2(6) = &H0

@@ -148,7 +148,7 @@ Public Class Form1
                 Case -5
                     Resultstr = "No response from printer"
             End Select
-            TextBox1.Text = Resultstr.ToString()
+            TextBox1.Text = Resultstr
         Else
             ' Index 0 maps to COM1: and index 9 to COM10:, mirroring the ten items added in
             ' Form1_Load.
@@ -209,7 +209,7 @@ Public Class Form1
                 Case -5
                     Resultstr = "No response from printer"
             End Select
-            TextBox1.Text = Resultstr.ToString()
+            TextBox1.Text = Resultstr
         End If
     End Sub
 
@@ -222,7 +222,7 @@ Public Class Form1
         Else
             Resultstr = "Close failure"
         End If
-        TextBox1.Text = Resultstr.ToString()
+        TextBox1.Text = Resultstr
     End Sub
 
 
@@ -232,8 +232,6 @@ Public Class Form1
         ' A VB array bound is the last index, so CallCommand(2) holds three bytes, matching the
         ' length 3 passed below.
         Dim CallCommand(2) As Byte
-        Dim Resultstr As String = ""
-        Dim ProtasStr As String = ""
         CallCommand(0) = &H1B
         CallCommand(1) = &H20
         CallCommand(2) = &H0

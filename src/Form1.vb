@@ -135,7 +135,7 @@ Public Class Form1
             ' A code outside 1 to -5 leaves Resultstr empty, so TextBox1 is cleared rather than
             ' showing the value.
             Select Case wlanHandle
-                Case 1
+                Case SUCCESS
                     Resultstr = "Success"
                 Case -1
                     Resultstr = "Already opened"
@@ -196,7 +196,7 @@ Public Class Form1
             End Select
             RESULT = InitPrinter(PORT, SPEED, RTS_CTS)
             Select Case RESULT
-                Case 1
+                Case SUCCESS
                     Resultstr = "Success"
                 Case -1
                     Resultstr = "Already opened"

@@ -120,7 +120,7 @@ Public Class Form1
         Dim RESULT As Integer, Resultstr As String = ""
         Dim PORT As String = ""
         Dim ConState As Boolean
-        Dim wlanHandle As Integer
+        Dim wlanResult As Integer
         ' Any earlier connection is dropped first, so pressing OPEN twice or switching between
         ' serial and network does not end at -1, shown as Already opened.
         ClosePrinter()
@@ -131,10 +131,10 @@ Public Class Form1
             ' The network path always uses port 1470 and a timeout argument of 3000; only the
             ' address comes from the form.
             iPortNum = 1470
-            wlanHandle = InitWlanPrinter(sIP_ADDR, iPortNum, 3000, ConState)
+            wlanResult = InitWlanPrinter(sIP_ADDR, iPortNum, 3000, ConState)
             ' A code outside 1 to -5 leaves Resultstr empty, so TextBox1 is cleared rather than
             ' showing the value.
-            Select Case wlanHandle
+            Select Case wlanResult
                 Case SUCCESS
                     Resultstr = "Success"
                 Case -1
